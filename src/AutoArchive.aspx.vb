@@ -61,7 +61,7 @@ Partial Class Apps_Archive_AutoArchive
 
                 f.InputStream.Read(bytes, 0, f.ContentLength)
                 Dim ap As New Polst.BusinessLogic.ArchiveProvider
-                results = ap.GetParticpantsToArchive(f.InputStream).ToList()
+                results = ap.GetParticpantsToArchive(New MemoryStream(bytes, 0, f.ContentLength)).ToList()
 
                 ' The results are kept in the session so grid commands and the archive click can
                 ' use them without another upload.
