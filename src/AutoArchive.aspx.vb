@@ -102,7 +102,7 @@ Partial Class Apps_Archive_AutoArchive
         ' ensure the state of the grid has not changed
         ' thereby preventing a "suprise" postback
 
-        BindGrids(Session(_SessionVarName))
+        BindGrids(If(Session(_SessionVarName), New List(Of Polst.Model.AutoArchiveParticipant)))
     End Sub
 
     Protected Sub btnArchive_Click(sender As Object, e As EventArgs) Handles btnArchive.Click

@@ -14,7 +14,7 @@ Public Class AutoArchiveTests
         Return _client.Post("btnUpload", "LastName,FirstName,DateOfBirth" & vbLf & String.Join(vbLf, lastNames.Select(Function(n) If(n = "", "", $"{n}{_id}, ann ,1990-01-02"))))
     End Function
 
-    ' Match matches one participant, None none, Twin two, Gone an archived one only; returns Match's ID.
+    ' Match matches one participant, None none, Twin two, Gone an archived one only.
     Private Function UploadMixedList() As Object
         Dim matchId = Sql("INSERT INTO participant (last_name, first_name, date_of_birth, archived_date) SELECT n || @p, 'Ann', '1990-01-02', a " &
                           "FROM (VALUES ('Match', NULL::timestamp), ('Twin', NULL), ('Twin', NULL), ('Gone', now())) v (n, a) RETURNING participant_id", _id)
@@ -51,6 +51,7 @@ Public Class AutoArchiveTests
                      "WHERE participant_id = @p AND archive_type = 1 AND archived_date > now() - interval '1 minute'", matchId))
         Assert.Equal(2L, Sql("SELECT count(*) FROM participant WHERE last_name = @p AND archived_date IS NULL", "Twin" & _id))
         Assert.Contains("Error: ", _client.Post("btnArchive"))
+        Assert.Contains("btnUpload", _client.Post("rgMatching", argument:="Page$1"))
     End Sub
 
     <Fact>
