@@ -97,7 +97,7 @@ Partial Class Apps_Archive_AutoArchive
     End Sub
 
 
-    Protected Sub RadGrid1_ItemCommand(ByVal source As Object, ByVal e As Telerik.Web.UI.GridCommandEventArgs) Handles rgNonMatching.ItemCommand, rgMatching.ItemCommand
+    Protected Sub Grids_ItemCommand(ByVal source As Object, ByVal e As Telerik.Web.UI.GridCommandEventArgs) Handles rgNonMatching.ItemCommand, rgMatching.ItemCommand
         ' Rebind the grid when a command is fired as this will
         ' ensure the state of the grid has not changed
         ' thereby preventing a "suprise" postback
